@@ -159,7 +159,7 @@ Partial Class BloodBank_BloodStockSituation
 
                 Row = Row + "<td style='font-size:12px;width:5%;'><b>" + "0" & TotalCal & "" & j & "<b></td>"
             Else
-                Row = Row + "<td style='font-size:12px;width:5%;'><b>" + TotalCal & "" & j & "<b></td>"
+                Row = Row + "<td style='font-size:12px;width:5%;'><b>" & TotalCal & "" & j & "<b></td>"
             End If
             For i = 0 To BgDt.Rows.Count - 1
                 ' The alias is quoted into the filter and must match BLOODGROUPNAME exactly. This

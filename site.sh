@@ -16,7 +16,7 @@ PGDATA=$RUN/pg
 
 # PostgreSQL refuses to run as root: then it runs as the postgres user, in /tmp where that user
 # cannot reach the project's folder.
-as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
+as_pg() { if [ "$(id -u)" = 0 ]; then (cd / && runuser -u postgres -- "$@"); else "$@"; fi; }
 mkdir -p "$RUN" "$PGDATA"
 if [ "$(id -u)" = 0 ]; then
   chown postgres "$PGDATA"

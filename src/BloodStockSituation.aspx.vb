@@ -93,9 +93,8 @@ Partial Class BloodBank_BloodStockSituation
         Dim colCount As Integer = 0
         ' VB Trim returns an empty string when the session value is missing.
         _appDt = BloodBank.BloodStockSituationDetails(Trim(Session("HoCode")))
-        ' CopyToDataTable throws when no row has 1 to 42 days since bleeding, which ends the page
-        ' through the logged exception.
-        dt = _appDt.Select("BLEEDAFTERDAYS < = 42 AND BLEEDAFTERDAYS> 0 ").CopyToDataTable
+        ' The bags with 1 to 42 days since bleeding; empty when there are none.
+        dt = New DataView(_appDt, "BLEEDAFTERDAYS < = 42 AND BLEEDAFTERDAYS> 0 ", "", DataViewRowState.CurrentRows).ToTable
         dv = New DataView(dt)
 
         ' Distinct blood group names among the bags in that window.
@@ -128,7 +127,7 @@ Partial Class BloodBank_BloodStockSituation
         For tabletoCal = 42.ToString To TotalCal - 1
         Next
 
-        For TotalCal = 42.ToString To tabletoCal
+        For TotalCal = 1 To tabletoCal
 
 
             ' Ordinal suffix comes from the last digit: 42 gives "nd", 3 gives "rd".
@@ -164,7 +163,7 @@ Partial Class BloodBank_BloodStockSituation
             For i = 0 To BgDt.Rows.Count - 1
                 ' The alias is quoted into the filter and must match BLOODGROUPNAME exactly. This
                 ' searches all of _appDt, not the 1 to 42 day subset.
-                dr = _appDt.Select("BLOODGROUPNAME='" & BgDt.Rows(i)("BGC_Alias") & "' AND BLEEDAFTERDAYS=" & TotalCal & "")
+                dr = _appDt.Select("BLOODGROUPNAME='" & BgDt.Rows(i)("BGC_Alias") & "' AND BLEEDAFTERDAYS=" & TotalCal & "").GroupBy(Function(r) r("BAGNO")).Select(Function(g) g.First).ToArray
                 Dim Bags As String = ""
                 Dim Bagstot As String = ""
                 Dim BagsHtml As String = ""

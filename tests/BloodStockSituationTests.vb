@@ -60,12 +60,12 @@ Public Class BloodStockSituationTests
         Dim table As String()() = Rows(html)
 
         Assert.Equal({"Day", "A+", "A-", "B+", "B-", "AB+", "AB-", "O+", "O-"}, table(0))
-        Assert.Equal("42nd", table(1)(0))
-        Assert.StartsWith(h & "-1(FFPRBC)<br/>", table(1)(3))
-        Assert.All(table(1).Where(Function(cell, i) i > 0 AndAlso i <> 3), Sub(cell) Assert.Equal("<br/>", cell))
-        Assert.Equal({"X-Matched", "2", "0", "1", "0", "0", "0", "0", "0"}, table(2))
-        Assert.Equal({"Stock", "0", "0", "2", "0", "0", "0", "0", "0"}, table(3))
-        Assert.Equal(4, table.Length)
+        Assert.Equal(45, table.Length)
+        Assert.Equal({"01st", "02nd", "03rd", "04th", "11th", "12th", "21st", "42nd"}, {1, 2, 3, 4, 11, 12, 21, 42}.Select(Function(d) table(d)(0)))
+        Assert.Equal(h & "-1(FFPRBC)<br/><br/>", table(42)(3))
+        Assert.All(table.Skip(1).Take(42).SelectMany(Function(row, d) row.Skip(1).Where(Function(cell, i) d <> 41 OrElse i <> 2)), Sub(cell) Assert.Equal("<br/>", cell))
+        Assert.Equal({"X-Matched", "2", "0", "1", "0", "0", "0", "0", "0"}, table(43))
+        Assert.Equal({"Stock", "0", "0", "2", "0", "0", "0", "0", "0"}, table(44))
         Assert.Contains("Date: " & DateTime.Now.ToString("dd/MM/yyyy"), html)
         Assert.Contains("<h2>" & h & " Hospital</h2>", html)
         Assert.Contains("Entered by: " & h & " User", html)
@@ -83,9 +83,9 @@ Public Class BloodStockSituationTests
 
         Dim table As String()() = Rows(OpenPage(h))
 
-        Assert.Equal(h & "-1(RBC)<br/><br/>", table(1)(1))
-        Assert.Equal("1", table(2)(1))
-        Assert.Equal("1", table(3)(1))
+        Assert.Equal(h & "-1(RBC)<br/><br/>", table(42)(1))
+        Assert.Equal("1", table(43)(1))
+        Assert.Equal("1", table(44)(1))
     End Sub
 
     <Fact>
@@ -100,10 +100,10 @@ Public Class BloodStockSituationTests
     End Sub
 
     <Fact>
-    Public Sub HospitalWithNoBagBledOneTo42DaysAgoGetsAnEmptyPrintAreaAndALogEntry()
+    Public Sub UserWithNoProfileGetsAnEmptyPrintAreaAndALogEntry()
         Dim h As String = Seed(
-            "INSERT INTO bloodstock VALUES (@h || '-1', @h, 1, 'RBC', current_date, current_date + 42), " &
-            "(@h || '-2', @h, 1, 'RBC', current_date - 43, current_date + 5);")
+            "INSERT INTO bloodstock VALUES (@h || '-1', @h, 1, 'RBC', current_date - 42, current_date + 5); " &
+            "DELETE FROM userprofile WHERE usercode = @h;")
         Dim logFile As String = Path.Combine(SiteDir, "App_Data", "ErrorLog.txt")
         Dim logLength As Long = If(File.Exists(logFile), New FileInfo(logFile).Length, 0)
 

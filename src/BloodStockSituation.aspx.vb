@@ -20,8 +20,6 @@ Partial Class BloodBank_BloodStockSituation
     Dim _genFun As New GenFunction
     Dim BloodBank As New BloodBankBLL
     Dim _appDt As New DataTable
-    Dim _hospDT As New DataTable
-    Dim _hospitalBll As New Cylaza.Mediware.CAS.Domain.HospitalBLL
     Dim Usbll As New UserProfileBLL
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -42,18 +40,8 @@ Partial Class BloodBank_BloodStockSituation
 
     Private Sub LoadDetails()
 
-        Dim dtCurrentVisitDetails As DataTable
-        Dim sbRet As New StringBuilder()
-
-        Dim strBuilder As New StringBuilder()
-        Dim dsRecords As DataSet
-        Dim dsDetailTestRecords As DataSet
-        Dim StrFinNo As String = ""
-
         Dim dv As DataView
-        Dim hospDT As DataTable
         Dim BgDt As DataTable
-        Dim dt1 As DataTable
 
         Dim TotalCal, tabletoCal As Integer
 
@@ -63,12 +51,6 @@ Partial Class BloodBank_BloodStockSituation
 
 
         Dim strBloodUniWise As String = ""
-        Dim BloodGrpTr As String = ""
-
-
-        Dim StrBloodsituationHTML As String = ""
-
-        Dim Hospital As New HospitalBLL
 
         Dim strHTML As String = ""
         Dim sr As StreamReader = Nothing
@@ -107,7 +89,6 @@ Partial Class BloodBank_BloodStockSituation
 
         Dim dr As DataRow()
         Dim dr1 As DataRow
-        Dim BagNo As String = ""
         Dim bloodgroup As String = ""
         Dim dt3 As DataRow()
         Dim dr2 As DataRow
@@ -166,7 +147,6 @@ Partial Class BloodBank_BloodStockSituation
                 dr = _appDt.Select("BLOODGROUPNAME='" & BgDt.Rows(i)("BGC_Alias") & "' AND BLEEDAFTERDAYS=" & TotalCal & "").GroupBy(Function(r) r("BAGNO")).Select(Function(g) g.First).ToArray
                 Dim Bags As String = ""
                 Dim Bagstot As String = ""
-                Dim BagsHtml As String = ""
 
 
                 If dr.Count > 0 Then
@@ -227,7 +207,6 @@ Partial Class BloodBank_BloodStockSituation
             Row = Row + "</tr>"
 
             Colm = "<tr style='background:#e7e7e7; height:35px;font-size:18px;'><td><b>X-Matched</b></td>"
-            Dim xMacth As Integer = 0
             Dim dtCrm As DataTable
             Dim drCrm() As DataRow
             Dim TempCrMatch As Integer = 0

@@ -103,10 +103,9 @@ Partial Class BloodBank_BloodStockSituation
 
         Row = Row + "</tr>"
 
-        Dim j As String = 0
+        Dim j As String = ""
 
-        For tabletoCal = 42.ToString To TotalCal - 1
-        Next
+        tabletoCal = 42
 
         For TotalCal = 1 To tabletoCal
 

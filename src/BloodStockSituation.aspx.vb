@@ -103,7 +103,7 @@ Partial Class BloodBank_BloodStockSituation
 
         Row = Row + "</tr>"
 
-        Dim j As String = ""
+        Dim Suffix As String = ""
 
         tabletoCal = 42
 
@@ -111,24 +111,24 @@ Partial Class BloodBank_BloodStockSituation
 
 
             ' Ordinal suffix comes from the last digit: 42 gives "nd", 3 gives "rd".
-            Dim l As Integer = TotalCal Mod 10
-            Dim m As Integer = TotalCal Mod 100
-            Select Case l.ToString
+            Dim LastDigit As Integer = TotalCal Mod 10
+            Dim LastTwoDigits As Integer = TotalCal Mod 100
+            Select Case LastDigit.ToString
                 Case "1"
-                    j = "st"
+                    Suffix = "st"
                 Case "2"
-                    j = "nd"
+                    Suffix = "nd"
                 Case "3"
-                    j = "rd"
+                    Suffix = "rd"
                 Case "4"
-                    j = "th"
+                    Suffix = "th"
                 Case Else
-                    j = "th"
+                    Suffix = "th"
             End Select
 
             ' Endings 10 to 20 always take "th", so 11, 12 and 13 do not become "st", "nd", "rd".
-            If m >= 10 AndAlso m <= 20 Then
-                j = "th"
+            If LastTwoDigits >= 10 AndAlso LastTwoDigits <= 20 Then
+                Suffix = "th"
             End If
 
 
@@ -136,9 +136,9 @@ Partial Class BloodBank_BloodStockSituation
             ' Single digits get a leading zero, so 7 shows as "07th".
             If TotalCal < 10 Then
 
-                Row = Row + "<td style='font-size:12px;width:5%;'><b>" + "0" & TotalCal & "" & j & "<b></td>"
+                Row = Row + "<td style='font-size:12px;width:5%;'><b>" + "0" & TotalCal & "" & Suffix & "<b></td>"
             Else
-                Row = Row + "<td style='font-size:12px;width:5%;'><b>" & TotalCal & "" & j & "<b></td>"
+                Row = Row + "<td style='font-size:12px;width:5%;'><b>" & TotalCal & "" & Suffix & "<b></td>"
             End If
             For i = 0 To BgDt.Rows.Count - 1
                 ' The alias is quoted into the filter and must match BLOODGROUPNAME exactly. This
